@@ -111,9 +111,7 @@ Public Class PhotoClass
     ''' </summary>
     Public Sub DefineGeometry(ByVal IsZSupport As Boolean, ByVal spGeo As ISpatialReference, ByVal spWGS As ISpatialReference)
         Dim pPoint As IPoint
-        Dim clsid As New Guid("00A5CB41-52DA-11D0-A8F2-00608C85EDE5")
-        ' Creates the COM object registered under this CLSID and casts it to Point.
-        pPoint = CType(Activator.CreateInstance(System.Runtime.InteropServices.Marshal.GetTypeFromCLSID(clsid)), Point)
+        pPoint = New Point
         pPoint.Y = Longitude
         pPoint.X = Latitude
         pPoint.SpatialReference = spGeo
@@ -138,7 +136,7 @@ Public Class PhotoClass
         ' plus the file name, for use as the texture. A 4000x3000 photo becomes 400x300.
         Dim bitm As New Bitmap(PathFileName)
         Dim bitm1 As New Bitmap(bitm, CType(bitm.Width * 0.1, Integer), CType(bitm.Height * 0.1, Integer))
-        Dim bmpPath As String = Path.GetDirectoryName(PathFileName) & "\__" & Path.GetFileNameWithoutExtension(PathFileName) & ".bmp"
+        Dim bmpPath As String = Path.Combine(Path.GetDirectoryName(PathFileName), "__" & Path.GetFileNameWithoutExtension(PathFileName) & ".bmp")
         bitm1.Save(bmpPath, ImageFormat.Bmp)
         ' The aspect ratio must be read before the bitmap is disposed; it sets the panel height.
         Dim pct As Double = bitm.Height / bitm.Width
@@ -152,8 +150,8 @@ Public Class PhotoClass
         Dim pGeoMatList As IGeometryMaterialList = New GeometryMaterialList
         pGeoMatList.AddMaterial(pImgMat)
         pGeoMatList.AddMaterial(pClrMat)
-        Marshal.ReleaseComObject(pImgMat)
-        Marshal.ReleaseComObject(pClrMat)
+        If Marshal.IsComObject(pImgMat) Then Marshal.ReleaseComObject(pImgMat)
+        If Marshal.IsComObject(pClrMat) Then Marshal.ReleaseComObject(pClrMat)
 
         Dim pGenMPCreator As IGeneralMultiPatchCreator = New GeneralMultiPatchCreator
         '   Tell the creator how many patches, points, parts, texture points, and materials

@@ -125,11 +125,7 @@ Module module_Import
         Dim wf As IWorkspaceFactory
         Dim ipn As ESRI.ArcGIS.esriSystem.IPropertySet
         Dim iname As ESRI.ArcGIS.esriSystem.IName
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-        guidNumber = New System.Guid("71FE75F0-EA0C-4406-873E-B7D53748AE7E")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        wf = System.Activator.CreateInstance(hObj)
+        wf = New FileGDBWorkspaceFactory
 
         Dim iNumber As Integer = 1
         Dim sBase As String = sDatabase
@@ -153,12 +149,7 @@ Module module_Import
     ''' Every feature class created here uses this field as its object ID.
     ''' </summary>
     Public Function AddFieldOID() As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fOID As IFieldEdit = System.Activator.CreateInstance(hObj)
+        Dim fOID As IFieldEdit = New Field
         With fOID
             .Name_2 = "OID"
             .Type_2 = esriFieldType.esriFieldTypeOID
@@ -170,12 +161,7 @@ Module module_Import
     End Function
 
     Public Function AddFieldOID2() As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fOID As IFieldEdit = System.Activator.CreateInstance(hObj)
+        Dim fOID As IFieldEdit = New Field
         With fOID
             .Name_2 = "ATTACHMENTID"
             .Type_2 = esriFieldType.esriFieldTypeOID
@@ -187,12 +173,7 @@ Module module_Import
     End Function
 
     Private Function AddNewFieldDouble(ByVal nameF As String, ByVal aliasF As String) As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fld As IField = System.Activator.CreateInstance(hObj)
+        Dim fld As IField = New Field
 
         Dim fldEdit As IFieldEdit = fld
         fldEdit.Name_2 = nameF
@@ -203,12 +184,7 @@ Module module_Import
     End Function
 
     Private Function AddNewFieldInteger(ByVal nameF As String, ByVal aliasF As String) As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fld As IField = System.Activator.CreateInstance(hObj)
+        Dim fld As IField = New Field
 
         Dim fldEdit As IFieldEdit = fld
         fldEdit.Name_2 = nameF
@@ -219,12 +195,7 @@ Module module_Import
     End Function
 
     Private Function AddNewFieldString(ByVal nameF As String, ByVal aliasF As String, ByVal len As Short) As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fld As IField = System.Activator.CreateInstance(hObj)
+        Dim fld As IField = New Field
 
         Dim fldEdit As IFieldEdit = fld
         fldEdit.Name_2 = nameF
@@ -236,12 +207,7 @@ Module module_Import
     End Function
 
     Private Function AddNewFieldDate(ByVal nameF As String, ByVal aliasF As String) As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fld As IField = System.Activator.CreateInstance(hObj)
+        Dim fld As IField = New Field
 
         Dim fldEdit As IFieldEdit = fld
         fldEdit.Name_2 = nameF
@@ -252,29 +218,20 @@ Module module_Import
     End Function
 
     Private Function AddNewFieldRaster(ByVal nameF As String, ByVal aliasF As String) As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fld As IField2 = System.Activator.CreateInstance(hObj)
+        Dim fld As IField2 = New Field
 
         Dim fldEdit As IFieldEdit2 = fld
         fldEdit.Name_2 = nameF
         fldEdit.AliasName_2 = aliasF
         fldEdit.Type_2 = esriFieldType.esriFieldTypeRaster
 
-        guidNumber = New System.Guid("A8386192-3659-4525-984F-5D643A40EE8C")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim rDefine As IRasterDef = System.Activator.CreateInstance(hObj)
+        Dim rDefine As IRasterDef = New RasterDef
 
         rDefine.Description = "Оригинальные фотографии"
         rDefine.IsManaged = True
 
         With rDefine
-            guidNumber = New System.Guid("B286C06B-0879-11D2-AACA-00C04FA33C20")
-            hObj = System.Type.GetTypeFromCLSID(guidNumber)
-            .SpatialReference = System.Activator.CreateInstance(hObj)
+            .SpatialReference = New UnknownCoordinateSystem
         End With
 
         fldEdit.RasterDef = rDefine
@@ -283,12 +240,7 @@ Module module_Import
     End Function
 
     Private Function AddNewFieldBlob(ByVal nameF As String, ByVal aliasF As String) As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fld As IField2 = System.Activator.CreateInstance(hObj)
+        Dim fld As IField2 = New Field
 
         Dim fldEdit As IFieldEdit2 = fld
         fldEdit.Name_2 = nameF
@@ -299,12 +251,7 @@ Module module_Import
     End Function
 
     Private Function AddFieldShape(ByVal typeShape As esriGeometryType, ByVal spRef As ISpatialReference, mode3D As Boolean) As IField
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-
-        guidNumber = New System.Guid("439A0D52-3915-11D1-9CA7-0000F8780619")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim tDef As IGeometryDefEdit = System.Activator.CreateInstance(hObj)
+        Dim tDef As IGeometryDefEdit = New GeometryDef
 
         With tDef
             ' A single spatial index grid of size 100.
@@ -318,9 +265,7 @@ Module module_Import
             .SpatialReference_2 = spRef
         End With
 
-        guidNumber = New System.Guid("F94F7534-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim fldShp As IFieldEdit = System.Activator.CreateInstance(hObj)
+        Dim fldShp As IFieldEdit = New Field
 
         Dim fedit As IFieldEdit = fldShp
         With fedit
@@ -370,15 +315,9 @@ Module module_Import
         Dim flds As IFieldsEdit
         Dim UID As ESRI.ArcGIS.esriSystem.IUID
 
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-        guidNumber = New System.Guid("F94F7535-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        flds = System.Activator.CreateInstance(hObj)
+        flds = New Fields
 
-        guidNumber = New System.Guid("7B5B7020-C4F6-11D1-BC92-0000F875BCCE")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim spRef As SpatialReferenceEnvironment = System.Activator.CreateInstance(hObj)
+        Dim spRef As SpatialReferenceEnvironment = New SpatialReferenceEnvironment
         ' Both classes use the same projected coordinate system. DefinePhotos builds shapes in
         ' this system as well, so all three must stay the same.
         Dim pcs As ISpatialReference = spRef.CreateProjectedCoordinateSystem(102113)
@@ -406,15 +345,9 @@ Module module_Import
         Dim flds As IFieldsEdit
         Dim UID As ESRI.ArcGIS.esriSystem.IUID
 
-        Dim hObj As System.Type
-        Dim guidNumber As System.Guid
-        guidNumber = New System.Guid("F94F7535-9FDF-11D0-BEC7-00805F7C4268")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        flds = System.Activator.CreateInstance(hObj)
+        flds = New Fields
 
-        guidNumber = New System.Guid("7B5B7020-C4F6-11D1-BC92-0000F875BCCE")
-        hObj = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim spRef As SpatialReferenceEnvironment = System.Activator.CreateInstance(hObj)
+        Dim spRef As SpatialReferenceEnvironment = New SpatialReferenceEnvironment
         Dim pcs As ISpatialReference = spRef.CreateProjectedCoordinateSystem(102113)
 
         flds.AddField(AddFieldOID())
@@ -538,7 +471,7 @@ Module module_Import
             Dim bit As New Bitmap(f)
             Dim bmNewSmall As New Bitmap(bit, bit.Width * varAddIn.Setting.PercentChangeSize / 100,
                                          bit.Height * varAddIn.Setting.PercentChangeSize / 100)
-            filename = IO.Path.GetDirectoryName(f) & "\_" & IO.Path.GetFileNameWithoutExtension(f) & ".jpg"
+            filename = IO.Path.Combine(IO.Path.GetDirectoryName(f), "_" & IO.Path.GetFileNameWithoutExtension(f) & ".jpg")
             bmNewSmall.Save(filename)
             bit = Nothing
             bmNewSmall = Nothing
@@ -550,9 +483,7 @@ Module module_Import
         ' the file. The resized copy is written to that same folder.
         Dim rasterDataset As IRasterDataset = rasterWorkspace.OpenRasterDataset(IO.Path.GetFileName(filename))
 
-        Dim guidNumber As System.Guid = New System.Guid("93D0B191-6BF1-418F-AB89-6F290278C245")
-        Dim hObj As System.Type = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim rasterV As IRasterValue = System.Activator.CreateInstance(hObj)
+        Dim rasterV As IRasterValue = New RasterValue
 
         rasterV.RasterDataset = rasterDataset
 
@@ -586,9 +517,7 @@ Module module_Import
         Dim memoryBlobStream As ESRI.ArcGIS.esriSystem.IMemoryBlobStream = New ESRI.ArcGIS.esriSystem.MemoryBlobStreamClass()
         memoryBlobStream.LoadFromFile(filename)
 
-        Dim guidNumber As System.Guid = New System.Guid("6BB22B36-EEF6-4945-83DB-0BE9D010CF6B")
-        Dim hObj As System.Type = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim attachment As IAttachment = System.Activator.CreateInstance(hObj)
+        Dim attachment As IAttachment = New Attachment
 
         attachment.ContentType = "image/jpeg"
         attachment.Data = memoryBlobStream
@@ -681,9 +610,7 @@ Module module_Import
         Dim eW As ExifWorks
         Dim ph As PhotoClass
 
-        Dim guidNumber As System.Guid = New System.Guid("7B5B7020-C4F6-11D1-BC92-0000F875BCCE")
-        Dim hObj As System.Type = System.Type.GetTypeFromCLSID(guidNumber)
-        Dim spRef As SpatialReferenceEnvironment = System.Activator.CreateInstance(hObj)
+        Dim spRef As SpatialReferenceEnvironment = New SpatialReferenceEnvironment
         Dim gcs As ISpatialReference = spRef.CreateGeographicCoordinateSystem(4326)
         Dim pcs As ISpatialReference = spRef.CreateProjectedCoordinateSystem(102113)
 
@@ -774,9 +701,7 @@ Module module_Import
         Dim wfr As IWorkspaceFactory
 
         If varAddIn.Setting.KindSaveImage = 1 Then
-            Dim guidNumber As System.Guid = New System.Guid("4C91D963-3390-11D2-8D25-0000F8780535")
-            Dim hObj As System.Type = System.Type.GetTypeFromCLSID(guidNumber)
-            wfr = CType(System.Activator.CreateInstance(hObj), IWorkspaceFactory)
+            wfr = New RasterWorkspaceFactory
             ' Photos(0) exists because ScanData calls this only when Count > 0. All photos come
             ' from one folder, so the folder of the first photo serves all of them.
             rasterWorkspace = wfr.OpenFromFile(IO.Path.GetDirectoryName(Photos(0).PathFileName), 0)

@@ -60,7 +60,7 @@ Module module_Open
 
         'Выбор базы геоданных
         gxDialog = New GxDialog
-        gxObjectFilter = New GxFilterPersonalGeodatabases
+        gxObjectFilter = New GxFilterFileGeodatabases
         gxDialog.ObjectFilter = gxObjectFilter
         gxDialog.Title = "Выберите  базу геоданных"
 

@@ -28,6 +28,15 @@ Public Module varAddIn
     Public App As IApplication
 
     ''' <summary>
+    ''' Создает настройки один раз и читает их из файла
+    ''' </summary>
+    Public Sub LoadSetting()
+        If Setting IsNot Nothing Then Exit Sub
+        Setting = New SettingClass
+        Setting.ReadSetting()
+    End Sub
+
+    ''' <summary>
     ''' Выбираем Карту 
     ''' </summary>
     Public Function GetMap() As IMap

@@ -1,6 +1,5 @@
 Imports System.Collections.Generic
 Imports System.Windows.Forms
-Imports System.Drawing
 
 Imports ESRI
 Imports ESRI.ArcGIS.Geometry

@@ -130,7 +130,7 @@ Public Class PhotoClass
         ' "__name.bmp" and replacing any file of that name.
         Dim bm2 As Bitmap = New Bitmap(bm, CInt(bm.Width * 0.1), CInt(bm.Height * 0.1))
         ' сохраняем и закрываем
-        Dim p_file As String = IO.Path.GetDirectoryName(PathFileName) & "\__" & IO.Path.GetFileNameWithoutExtension(PathFileName) & ".bmp"
+        Dim p_file As String = IO.Path.Combine(IO.Path.GetDirectoryName(PathFileName), "__" & IO.Path.GetFileNameWithoutExtension(PathFileName) & ".bmp")
         bm2.Save(p_file, ImageFormat.Bmp)
         Dim kp As Double = bm.Height / bm.Width
         bm.Dispose()
@@ -147,8 +147,8 @@ Public Class PhotoClass
         matlist = New ESRI.ArcGIS.Analyst3D.GeometryMaterialList()
         matlist.AddMaterial(mat1)
         matlist.AddMaterial(mat2)
-        Marshal.ReleaseComObject(mat1)
-        Marshal.ReleaseComObject(mat2)
+        If Marshal.IsComObject(mat1) Then Marshal.ReleaseComObject(mat1)
+        If Marshal.IsComObject(mat2) Then Marshal.ReleaseComObject(mat2)
 
         ' Создаем сам треугольник
         ' Create a new instance of a multipatch creator.

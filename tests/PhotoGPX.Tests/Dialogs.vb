@@ -1,0 +1,66 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Xunit
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Answers the modal dialogs and messages that the code opens, in order: each answer fills the form and
+''' gives the result it closes with. A dialog beyond the answers is cancelled. Seen keeps each dialog's
+''' message text (for a message box) or title.
+''' </summary>
+Public Class Dialogs
+    Implements IDisposable
+    Private ReadOnly answers As Queue(Of Func(Of Form, DialogResult))
+    Private ReadOnly handled As New HashSet(Of Form)
+    Private ReadOnly timer As New Timer With {.Interval = 50}
+    Public ReadOnly Property Seen As New List(Of String)
+
+    Public Sub New(ByVal ParamArray answers As Func(Of Form, DialogResult)())
+        Me.answers = New Queue(Of Func(Of Form, DialogResult))(answers)
+        AddHandler timer.Tick, AddressOf Answer
+        timer.Start()
+    End Sub
+
+    ''' <summary>Closes a message box with OK.</summary>
+    Public Shared Function Ok(ByVal form As Form) As DialogResult
+        Return DialogResult.OK
+    End Function
+
+    Private Sub Answer(sender As Object, e As EventArgs)
+        For Each form In Application.OpenForms.Cast(Of Form)().ToList()
+            If Not form.Visible OrElse Not form.Modal OrElse handled.Contains(form) Then Continue For
+            handled.Add(form)
+            Dim text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+            Seen.Add(If(text Is Nothing, form.Text, CStr(text.GetValue(form))))
+            Dim result = If(answers.Count = 0, DialogResult.Cancel, answers.Dequeue()(form))
+            If form.Visible Then form.DialogResult = result
+            Return
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+End Class
+
+''' <summary>Settings of each test run in a folder of their own, and a fresh copy of the test photos.</summary>
+Public Module TestPlace
+    Public ReadOnly Root As String = IO.Path.Combine(IO.Path.GetTempPath(), "photogpx-tests-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub Prepare()
+        IO.Directory.CreateDirectory(Root)
+        Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", IO.Path.Combine(Root, "config"))
+    End Sub
+
+    ''' <summary>A new folder holding the test photos (three with GPS tags, one without).</summary>
+    Public Function PhotoFolder() As String
+        Prepare()
+        Dim folder = IO.Path.Combine(Root, Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(folder)
+        For Each f In IO.Directory.GetFiles(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photos"))
+            IO.File.Copy(f, IO.Path.Combine(folder, IO.Path.GetFileName(f)))
+        Next
+        Return folder
+    End Function
+End Module
