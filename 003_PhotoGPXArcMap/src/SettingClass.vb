@@ -65,7 +65,7 @@ Public Class SettingClass
             Return iViewDistance
         End Get
         Set(ByVal value As Int32)
-            If value >= 1 And value <= 1000 Then iViewDistance = value Else : iViewDistance = 20
+            If value >= 1 And value <= 1000 Then iViewDistance = value Else iViewDistance = 20
         End Set
     End Property
     Private iViewWidth As Int32
@@ -77,7 +77,7 @@ Public Class SettingClass
             Return iViewWidth
         End Get
         Set(ByVal value As Int32)
-            If value >= 1 And value <= 1000 Then iViewWidth = value Else : iViewWidth = 20
+            If value >= 1 And value <= 1000 Then iViewWidth = value Else iViewWidth = 20
         End Set
     End Property
     Public Property IsZSupport() As Boolean
@@ -96,7 +96,7 @@ Public Class SettingClass
             Return iShowLeft
         End Get
         Set(ByVal value As Int32)
-            If value < 0 Then iShowLeft = 0 Else : iShowLeft = value
+            If value < 0 Then iShowLeft = 0 Else iShowLeft = value
         End Set
     End Property
     Private iShowTop As Int32
@@ -105,7 +105,7 @@ Public Class SettingClass
             Return iShowTop
         End Get
         Set(ByVal value As Int32)
-            If value < 0 Then iShowTop = 0 Else : iShowTop = value
+            If value < 0 Then iShowTop = 0 Else iShowTop = value
         End Set
     End Property
 

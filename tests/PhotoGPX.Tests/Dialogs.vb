@@ -64,3 +64,30 @@ Public Module TestPlace
         Return folder
     End Function
 End Module
+
+''' <summary>Sets the add-in's shared state as the commands leave it: the application and the settings.</summary>
+Public Module AddInState
+    Public Function UseSetting(ByVal folder As String, ByVal kind As Integer, ByVal multipatch As Boolean) As PhotoGPX.ArcMap.SettingClass
+        Dim setting As New PhotoGPX.ArcMap.SettingClass With {.DirectoryPhoto = folder, .IsDirectoryGDB = True, .KindSaveImage = kind,
+            .IsChangeSize = False, .PercentChangeSize = 50, .IsMakeMultipatch = multipatch, .ViewDistance = 20, .ViewWidth = 10, .IsZSupport = True,
+            .ShowLeft = 10, .ShowTop = 20, .ShowWidth = 400, .ShowHeight = 300}
+        PhotoGPX.ArcGlobe.varAddIn.Setting = setting
+        Return setting
+    End Function
+
+    Public Function NewApp() As ESRI.ArcGIS.ArcGlobe.GMxApplication
+        Dim app As New ESRI.ArcGIS.ArcGlobe.GMxApplication
+        PhotoGPX.ArcGlobe.varAddIn.App = app
+        Return app
+    End Function
+
+    Public Function GlobeOf(ByVal app As ESRI.ArcGIS.ArcGlobe.GMxApplication) As ESRI.ArcGIS.GlobeCore.Globe
+        Return DirectCast(app.Document, ESRI.ArcGIS.ArcGlobe.GMxDocument).Globe
+    End Function
+
+    ''' <summary>Web Mercator of a longitude and latitude, by the spherical formulas.</summary>
+    Public Function Mercator(ByVal lon As Double, ByVal lat As Double) As Double()
+        Const R As Double = 6378137
+        Return {R * lon * Math.PI / 180, R * Math.Log(Math.Tan(Math.PI / 4 + lat * Math.PI / 360))}
+    End Function
+End Module
