@@ -427,6 +427,17 @@ Module module_Open
                 ' the class extent itself stays as is.
                 varAddIn.ZoomMap(ext)
             Case 1
+                ' The camera moves by the offset of its target to the extent's centre, so it keeps
+                ' its distance and direction.
+                Dim GlobCam As ESRI.ArcGIS.GlobeCore.IGlobeCamera = varAddIn.View3D_GetViewer(map).Camera
+                Dim obsLat, obsLon, obsAlt, tarLat, tarLon, tarAlt As Double
+                GlobCam.GetObserverLatLonAlt(obsLat, obsLon, obsAlt)
+                GlobCam.GetTargetLatLonAlt(tarLat, tarLon, tarAlt)
+                Dim dLat As Double = (ext.YMin + ext.YMax) / 2 - tarLat
+                Dim dLon As Double = (ext.XMin + ext.XMax) / 2 - tarLon
+                GlobCam.SetObserverLatLonAlt(obsLat + dLat, obsLon + dLon, obsAlt)
+                GlobCam.SetTargetLatLonAlt(tarLat + dLat, tarLon + dLon, tarAlt)
+                map.Refresh()
         End Select
     End Sub
 End Module
