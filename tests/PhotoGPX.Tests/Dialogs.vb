@@ -65,7 +65,7 @@ Public Module TestPlace
     End Function
 End Module
 
-''' <summary>Sets the add-in's shared state as the commands leave it: the application and the settings.</summary>
+''' <summary>Starts the add-in and sets its shared state as the commands leave it: the application and the settings.</summary>
 Public Module AddInState
     Public Function UseSetting(ByVal folder As String, ByVal kind As Integer, ByVal multipatch As Boolean) As PhotoGPX.ArcMap.SettingClass
         Dim setting As New PhotoGPX.ArcMap.SettingClass With {.DirectoryPhoto = folder, .IsDirectoryGDB = True, .KindSaveImage = kind,
@@ -75,7 +75,18 @@ Public Module AddInState
         Return setting
     End Function
 
+    Private hook As ESRI.ArcGIS.ArcGlobe.GMxApplication
+
+    ''' <summary>
+    ''' A new globe application for a command to run in, once the add-in has been started as the host starts
+    ''' it: from its manifest, its entry point getting a globe application as its hook.
+    ''' </summary>
     Public Function NewApp() As ESRI.ArcGIS.ArcGlobe.GMxApplication
+        If hook Is Nothing Then
+            TestPlace.Prepare()
+            hook = New ESRI.ArcGIS.ArcGlobe.GMxApplication
+            Global.ArcGlobe.AddInHost.LoadAddIn(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Config.esriaddinx"), hook)
+        End If
         Dim app As New ESRI.ArcGIS.ArcGlobe.GMxApplication
         PhotoGPX.ArcGlobe.varAddIn.App = app
         Return app
