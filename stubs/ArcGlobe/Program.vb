@@ -1,5 +1,5 @@
 ' Stand-in for the ArcGlobe program: a window with the add-in's toolbar, the globe's layers and camera
-' (shown after each Refresh) and the status bar's progress message.
+' (shown after each Refresh and each added or deleted layer) and the status bar's progress message.
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.ArcGlobe
 Imports ESRI.ArcGIS.Carto

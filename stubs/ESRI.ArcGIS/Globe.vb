@@ -96,7 +96,8 @@ Namespace ESRI.ArcGIS.GlobeCore
         Public ReadOnly Property ActiveViewer As ISceneViewer = New SceneViewer Implements IGlobeDisplay.ActiveViewer
     End Class
 
-    ''' <summary>The globe: its layers in a list, a geographic spatial reference, exaggeration 1.</summary>
+    ''' <summary>The globe: its layers in a list, a geographic spatial reference, exaggeration 1. Refreshed is raised by
+    ''' Refresh and when a layer is added or deleted.</summary>
     Public Class Globe
         Implements IGlobe, IScene, IMap, IMapLayers, IActiveView
         Public ReadOnly Property Layers As New List(Of ILayer)
@@ -110,10 +111,12 @@ Namespace ESRI.ArcGIS.GlobeCore
 
         Public Sub AddLayer(ByVal layer As ILayer) Implements IMap.AddLayer
             Layers.Add(layer)
+            RaiseEvent Refreshed(Me, EventArgs.Empty)
         End Sub
 
         Public Sub DeleteLayer(ByVal layer As ILayer) Implements IMap.DeleteLayer
             Layers.Remove(layer)
+            RaiseEvent Refreshed(Me, EventArgs.Empty)
         End Sub
 
         Public ReadOnly Property LayersOf(ByVal uid As UID, ByVal recursive As Boolean) As IEnumLayer Implements IMapLayers.Layers
