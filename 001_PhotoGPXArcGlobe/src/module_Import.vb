@@ -372,8 +372,8 @@ Module module_Import
         EA.in_dataset = ds.Workspace.PathName & "\" & ds.BrowseName
         myGP.Execute(EA, Nothing)
 
-        Dim pMap As IMap = varAddIn.GetMap()
-        Dim pMapLayers As IMapLayers = pMap
+        Dim pMap As IBasicMap = varAddIn.GetMap()
+        Dim pMapLayers As IBasicMap = pMap
 
         Dim pEnuml As IEnumLayer
         Dim pUID As New ESRI.ArcGIS.esriSystem.UID

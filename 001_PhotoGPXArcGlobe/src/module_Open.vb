@@ -168,7 +168,7 @@ Module module_Open
         varAddIn.Setting.WriteSetting()
 
         'Открываем врезку 
-        Dim map As IMap = varAddIn.GetMap()
+        Dim map As IBasicMap = varAddIn.GetMap()
         ' With no map, nothing is added or zoomed, but the settings above have already been
         ' written.
         If map Is Nothing Then Exit Sub
@@ -207,7 +207,7 @@ Module module_Open
     ''' <summary>
     ''' Добавляем слои
     ''' </summary>
-    Private Sub ShowLayers(open As SOpen, fcPoint As IFeatureClass, fcMulti As IFeatureClass, map As IMap)
+    Private Sub ShowLayers(open As SOpen, fcPoint As IFeatureClass, fcMulti As IFeatureClass, map As IBasicMap)
         Dim Lay As IFeatureLayer
 
         'Добавляем слой мультиточки

@@ -48,11 +48,11 @@ Module module_Show
         Dim bRes As Boolean = False
 
         'Выбираем карту 
-        Dim map As IMap = varAddIn.GetMap
+        Dim map As IBasicMap = varAddIn.GetMap
         If map Is Nothing Then Exit Function
 
         'Проверка всех слоев на фотографий
-        Dim mapLay As IMapLayers
+        Dim mapLay As IBasicMap
         Dim classID As UID
         Dim enumLay As IEnumLayer
         Dim Lay As IFeatureLayer

@@ -39,9 +39,9 @@ Public Module varAddIn
     ''' <summary>
     ''' Выбираем Карту 
     ''' </summary>
-    Public Function GetMap() As IMap
+    Public Function GetMap() As IBasicMap
         ' Stays Nothing when App is Nothing or is none of the three viewer types.
-        Dim map As IMap = Nothing
+        Dim map As IBasicMap = Nothing
 
         'Проверка 2D
         If TypeOf (App) Is IMxApplication Then
@@ -55,15 +55,15 @@ Public Module varAddIn
         If TypeOf (App) Is ISxApplication Then
             Dim mapDOC As ISxDocument
             mapDOC = CType(App.Document, ISxDocument)
-            ' The scene object is used as an IMap here, and callers also treat it as an
-            ' IActiveView.
-            map = CType(mapDOC.Scene, IMap)
+            ' A scene or a globe is no IMap: what it shares with a map is IBasicMap, and callers
+            ' also treat it as an IActiveView.
+            map = CType(mapDOC.Scene, IBasicMap)
         End If
 
         If TypeOf (App) Is IGMxApplication Then
             Dim mapDOC As IGMxDocument
             mapDOC = CType(App.Document, IGMxDocument)
-            map = CType(mapDOC.Scene, IMap)
+            map = CType(mapDOC.Scene, IBasicMap)
         End If
 
         Return map
@@ -82,7 +82,7 @@ Public Module varAddIn
 
         Dim rez As IEnvelope
 
-        spMap = CType(map, IMap).SpatialReference
+        spMap = CType(map, IBasicMap).SpatialReference
         spExt = ext.SpatialReference
 
 

@@ -264,7 +264,7 @@ Public Class windowShow
         Dim VCam As ICamera = varAddIn.View3D_GetViewer(vMap).Camera
 
         ' Проекция
-        Dim sr As ISpatialReference = CType(vMap, IMap).SpatialReference
+        Dim sr As ISpatialReference = CType(vMap, IBasicMap).SpatialReference
         If Not sr Is Nothing Then
             ' Проецируем в проекцию карты
             If sr.Name <> pPt.SpatialReference.Name Then
@@ -324,7 +324,7 @@ Public Class windowShow
         Dim VCam As IGlobeCamera = varAddIn.View3D_GetViewer(vMap).Camera
 
         ' Проекция
-        Dim sr As ISpatialReference = CType(vMap, IMap).SpatialReference
+        Dim sr As ISpatialReference = CType(vMap, IBasicMap).SpatialReference
         If Not sr Is Nothing Then
             ' Проецируем в проекцию карты
             If sr.Name <> pPt.SpatialReference.Name Then

@@ -89,13 +89,15 @@ Namespace ESRI.ArcGIS.Carto
         End Function
     End Class
 
+    ''' <summary>A map document's map. A scene and a globe are no IMap; a map is also an IBasicMap.</summary>
     Public Interface IMap
+    End Interface
+
+    ''' <summary>What a map, a scene and a globe have in common.</summary>
+    Public Interface IBasicMap
         ReadOnly Property SpatialReference As ISpatialReference
         Sub AddLayer(ByVal layer As ILayer)
         Sub DeleteLayer(ByVal layer As ILayer)
-    End Interface
-
-    Public Interface IMapLayers
         ''' <summary>The layers that implement the interface whose id the UID holds (all layers for Nothing).</summary>
         ReadOnly Property Layers(ByVal uid As UID, ByVal recursive As Boolean) As IEnumLayer
     End Interface

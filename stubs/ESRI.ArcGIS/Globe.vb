@@ -1,5 +1,5 @@
 ' Stand-in for ArcGIS Desktop: the globe application (ESRI.ArcGIS.ArcGlobe, GlobeCore), its document and its
-' one globe, which is also the scene, map and active view, and its camera; plus the map and scene
+' one globe, which is also the scene, basic map and active view, and its camera; plus the map and scene
 ' application interfaces (ArcMapUI, ArcScene) that the code tests for.
 Imports ESRI.ArcGIS.Analyst3D
 Imports ESRI.ArcGIS.Carto
@@ -99,27 +99,27 @@ Namespace ESRI.ArcGIS.GlobeCore
     ''' <summary>The globe: its layers in a list, a geographic spatial reference, exaggeration 1. Refreshed is raised by
     ''' Refresh and when a layer is added or deleted.</summary>
     Public Class Globe
-        Implements IGlobe, IScene, IMap, IMapLayers, IActiveView
+        Implements IGlobe, IScene, IBasicMap, IActiveView
         Public ReadOnly Property Layers As New List(Of ILayer)
         Public ReadOnly Property GlobeDisplay As IGlobeDisplay = New GlobeDisplay Implements IGlobe.GlobeDisplay
-        Public ReadOnly Property SpatialReference As ISpatialReference = New GeographicCoordinateSystem Implements IMap.SpatialReference
+        Public ReadOnly Property SpatialReference As ISpatialReference = New GeographicCoordinateSystem Implements IBasicMap.SpatialReference
         Public ReadOnly Property ExaggerationFactor As Double = 1 Implements IScene.ExaggerationFactor
         Public ReadOnly Property SceneGraph As ISceneGraph Implements IScene.SceneGraph
         Public Property Extent As IEnvelope Implements IActiveView.Extent
         Public ReadOnly Property ScreenDisplay As IScreenDisplay Implements IActiveView.ScreenDisplay
         Public Event Refreshed As EventHandler
 
-        Public Sub AddLayer(ByVal layer As ILayer) Implements IMap.AddLayer
+        Public Sub AddLayer(ByVal layer As ILayer) Implements IBasicMap.AddLayer
             Layers.Add(layer)
             RaiseEvent Refreshed(Me, EventArgs.Empty)
         End Sub
 
-        Public Sub DeleteLayer(ByVal layer As ILayer) Implements IMap.DeleteLayer
+        Public Sub DeleteLayer(ByVal layer As ILayer) Implements IBasicMap.DeleteLayer
             Layers.Remove(layer)
             RaiseEvent Refreshed(Me, EventArgs.Empty)
         End Sub
 
-        Public ReadOnly Property LayersOf(ByVal uid As UID, ByVal recursive As Boolean) As IEnumLayer Implements IMapLayers.Layers
+        Public ReadOnly Property LayersOf(ByVal uid As UID, ByVal recursive As Boolean) As IEnumLayer Implements IBasicMap.Layers
             Get
                 Dim id = If(uid Is Nothing, Guid.Empty, New Guid(CStr(uid.Value)))
                 Return New EnumLayer(Layers.Where(Function(l) uid Is Nothing OrElse l.GetType().GetInterfaces().Any(Function(i) i.GUID = id)))
