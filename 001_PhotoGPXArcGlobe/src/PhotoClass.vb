@@ -67,12 +67,12 @@ Public Class PhotoClass
     Public ReadOnly Property FormatAngle As String
         Get
             Dim corp() As String = {"на север", "на северо-восток", "на восток", "на юго-восток", "на юг", "на юго-запад", "на запад", "на северо-запад"}
-            ' Each compass sector spans 45 degrees, and CInt rounds halves to even. Angle 90 gives
-            ' (90 - 22.5) / 45 = 1.5, rounded to 2, "на восток". Angle 360 gives 7.5, rounded to
-            ' 8, which is clamped below.
-            Dim i = CInt((Me.Angle - 22.5) / 45)
+            ' Each compass sector spans 45 degrees centred on its direction, and CInt rounds halves
+            ' to even. Angle 80 gives 80 / 45 = 1.8, rounded to 2, "на восток". Angle 350 gives 7.8,
+            ' rounded to 8, which is north again.
+            Dim i = CInt(Me.Angle / 45)
             If i < 0 Then i = 0
-            If i = 8 Then i = 7
+            If i = 8 Then i = 0
             Return corp(i) & " (" & Format(Me.Angle, "N0") & ")"
         End Get
     End Property
@@ -312,19 +312,24 @@ Public Class PhotoClass
 
     ''' <summary>
     ''' Formats decimal degrees as degrees'minutes'seconds, with seconds rounded. 55.7558 gives 55,
-    ''' then Int(0.7558 * 60) = 45, then CInt(0.348 * 60) = 21, so "55'45'21".
+    ''' then Int(0.7558 * 60) = 45, then CInt(0.348 * 60) = 21, so "55'45'21". A negative value
+    ''' keeps its sign in front: -37.5 gives "-37'30'0".
     ''' </summary>
     Private Function ToFormat(ByVal zz As Double) As String
         Dim g, m As Integer
         Dim v As Double
+        Dim az As Double = Math.Abs(zz)
 
-        g = CInt(Int(zz))
-        v = zz - g
+        g = CInt(Int(az))
+        v = az - g
         m = CInt(Int(v * 60))
-        v = (zz - g) * 60
+        v = (az - g) * 60
         Dim s = v - Int(v)
         Dim ss = CInt(s * 60)
-        Return g.ToString & "'" & m.ToString & "'" & ss.ToString
+        ' Seconds that round up to 60 carry into the minutes, and 60 minutes into the degrees.
+        If ss = 60 Then ss = 0 : m += 1
+        If m = 60 Then m = 0 : g += 1
+        Return If(zz < 0, "-", "") & g.ToString & "'" & m.ToString & "'" & ss.ToString
     End Function
 
 End Class

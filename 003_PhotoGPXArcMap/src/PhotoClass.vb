@@ -66,12 +66,13 @@ Public Class PhotoClass
             s(6) = "на запад"
             s(7) = "на северо-запад"
 
-            ' Angle is meant to be 0–360. CInt rounds halves to even, so 90 gives (90 − 22.5) / 45
-            ' = 1.5, which becomes 2, "на восток". Results below 0 clamp to 0, and 8 (from 360)
-            ' clamps to 7; an Angle above 405 would index past the array.
-            Dim ii As Int32 = CInt((Angle - 22.5) / 45)
+            ' Angle is meant to be 0–360, each sector 45 degrees centred on its direction. CInt
+            ' rounds halves to even, so 80 gives 80 / 45 = 1.8, which becomes 2, "на восток".
+            ' Results below 0 clamp to 0, and 8 (from 337.5 up to 360) is north again; an Angle
+            ' above 382.5 would index past the array.
+            Dim ii As Int32 = CInt(Angle / 45)
             If ii < 0 Then ii = 0
-            If ii = 8 Then ii = 7
+            If ii = 8 Then ii = 0
             Return s(ii) & " (" & Format(Angle, "N0") & ")"
         End Get
     End Property
@@ -304,19 +305,23 @@ Public Class PhotoClass
 
     ''' <summary>
     ''' Formats decimal degrees as degrees'minutes'seconds, so 55.7558 gives 55'45'21. Seconds are
-    ''' rounded to a whole number and can reach 60. Int floors, so −37.5 gives −38'30'0.
+    ''' rounded to a whole number; 60 of them carry into the minutes. A negative value keeps its
+    ''' sign in front, so −37.5 gives −37'30'0.
     ''' </summary>
     Private Function ToFormat(ByVal zz As Double) As String
         Dim Ugol1, Ugol2, Ugol3 As Integer
         Dim buf As Double
-        Ugol1 = Int(zz)
-        buf = zz - Ugol1
+        Dim az As Double = Math.Abs(zz)
+        Ugol1 = Int(az)
+        buf = az - Ugol1
         Ugol2 = Int(buf * 60)
-        buf = (zz - Ugol1) * 60
+        buf = (az - Ugol1) * 60
         buf = buf - Int(buf)
         Ugol3 = buf * 60
+        If Ugol3 = 60 Then Ugol3 = 0 : Ugol2 += 1
+        If Ugol2 = 60 Then Ugol2 = 0 : Ugol1 += 1
 
-        ToFormat = Ugol1.ToString & "'" & Ugol2.ToString & "'" & Ugol3.ToString
+        ToFormat = If(zz < 0, "-", "") & Ugol1.ToString & "'" & Ugol2.ToString & "'" & Ugol3.ToString
     End Function
 
 End Class

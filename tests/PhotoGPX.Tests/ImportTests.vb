@@ -82,6 +82,13 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub HeadingsNameTheNearestCompassPointAndSecondsCarry()
+        Assert.Equal({"на северо-восток (30)", "на восток (80)", "на север (350)", "на север (360)"},
+                     {30, 80, 350, 360}.Select(Function(a) New PhotoGPX.ArcGlobe.PhotoClass With {.Angle = a}.FormatAngle))
+        Assert.Equal({"11'0'0", "-0'30'0"}, {10.99999, -0.5}.Select(Function(d) New PhotoGPX.ArcGlobe.PhotoClass With {.Latitude = d}.FormatLatitude))
+    End Sub
+
+    <Fact>
     Public Sub TagFormsParseAndEmptyTagsThrow()
         Assert.Equal(55 + 53 / 60 + 49.09 / 3600, module_Import.GetCoordinate("55°53'" & (49.09).ToString() & """"), 9)
         Assert.Equal(150.5, module_Import.GetH((150.5).ToString() & " m"))

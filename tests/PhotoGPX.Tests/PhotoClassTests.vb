@@ -28,4 +28,11 @@ Public Class PhotoClassTests
         Assert.NotEmpty(poster.Materials(0).TextureBytes)
         Assert.Empty(IO.Directory.GetFiles(folder, "__*"))
     End Sub
+
+    <Fact>
+    Public Sub HeadingsNameTheNearestCompassPointAndDegreesKeepTheirSign()
+        Assert.Equal({"на северо-восток (30)", "на восток (80)", "на север (350)", "на север (360)"},
+                     {30, 80, 350, 360}.Select(Function(a) New PhotoGPX.ArcMap.PhotoClass With {.Angle = a}.FormatAngle))
+        Assert.Equal({"-37'30'0", "-0'30'0", "11'0'0"}, {-37.5, -0.5, 10.99999}.Select(Function(d) New PhotoGPX.ArcMap.PhotoClass With {.Longitude = d}.FormatLongitude))
+    End Sub
 End Class
