@@ -10,14 +10,13 @@ Module Example
         Dim entry As New Global.My.Internal.AddInStartupObject
         Console.WriteLine("Entry point is the manager: " & entry.HostInitialize(New GMxApplication) & ", " & (Global.My.Internal.AddInStartupObject.GetThis() Is entry))
 
-        ' 003: a photo taken at 55.89697 N, 37.60347 E, looking east. Latitude holds the longitude and
-        ' Longitude the latitude, as the import fills them.
+        ' 003: a photo taken at 55.89697 N, 37.60347 E, looking east.
         Dim photo As New PhotoClass With {.PathFileName = If(args.Length > 0, args(0), "photo.jpg"), .DateCreate = #8/25/2014 10:00:00 AM#,
-                                          .Latitude = 37.60347, .Longitude = 55.89697, .Height = 150.5, .Angle = 90}
+                                          .Latitude = 55.89697, .Longitude = 37.60347, .Height = 150.5, .Angle = 90}
         Dim sr As New SpatialReferenceEnvironment
         photo.DefineGeometry(True, sr.CreateGeographicCoordinateSystem(4326), sr.CreateProjectedCoordinateSystem(102113))
         Console.WriteLine("Web Mercator: X {0:F1}, Y {1:F1}, Z {2}", photo.CoordX, photo.CoordY, photo.CoordZ)
-        Console.WriteLine("{0} | {1} | {2} | {3}", photo.FormatDateCreate, photo.FormatLongitude, photo.FormatLatitude, photo.FormatAngle)
+        Console.WriteLine("{0} | {1} | {2} | {3}", photo.FormatDateCreate, photo.FormatLatitude, photo.FormatLongitude, photo.FormatAngle)
         If IO.File.Exists(photo.PathFileName) Then
             Dim poster = DirectCast(photo.DefineMulti(True, 20, 10), MultiPatch)
             Console.WriteLine("Poster: {0} points, first corner X {1:F1}, Y {2:F1}, Z {3:F1}", poster.Points.Length, poster.Points(0).X, poster.Points(0).Y, poster.Points(0).Z)

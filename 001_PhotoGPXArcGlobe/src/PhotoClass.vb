@@ -112,8 +112,8 @@ Public Class PhotoClass
     Public Sub DefineGeometry(ByVal IsZSupport As Boolean, ByVal spGeo As ISpatialReference, ByVal spWGS As ISpatialReference)
         Dim pPoint As IPoint
         pPoint = New Point
-        pPoint.Y = Longitude
-        pPoint.X = Latitude
+        pPoint.Y = Latitude
+        pPoint.X = Longitude
         pPoint.SpatialReference = spGeo
         ' Project converts the coordinates in place from spGeo into spWGS. Z is set only after
         ' projection.

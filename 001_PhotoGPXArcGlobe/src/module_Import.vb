@@ -629,8 +629,11 @@ Module module_Import
                 ph.PathFileName = f
                 ph.DateCreate = eW.DateTimeOriginal
 
-                ph.Longitude = GetCoordinate(GetTagString("GPSLatitude", etc))
-                ph.Latitude = GetCoordinate(GetTagString("GPSLongitude", etc))
+                ph.Latitude = GetCoordinate(GetTagString("GPSLatitude", etc))
+                ph.Longitude = GetCoordinate(GetTagString("GPSLongitude", etc))
+                ' The tags hold the degrees without sign; south and west are negative.
+                If GetTagString("GPSLatitudeRef", etc) = "S" Then ph.Latitude = -ph.Latitude
+                If GetTagString("GPSLongitudeRef", etc) = "W" Then ph.Longitude = -ph.Longitude
             Catch ex As Exception
                 Continue For
             End Try
@@ -680,10 +683,10 @@ Module module_Import
         fea.Value(fea.Fields.FindField("Дата")) = ph.DateCreate
         fea.Value(fea.Fields.FindField("Дата2")) = ph.FormatDateCreate
 
-        fea.Value(fea.Fields.FindField("Широта")) = ph.Longitude
-        fea.Value(fea.Fields.FindField("Долгота")) = ph.Latitude
-        fea.Value(fea.Fields.FindField("Широта2")) = ph.FormatLongitude
-        fea.Value(fea.Fields.FindField("Долгота2")) = ph.FormatLatitude
+        fea.Value(fea.Fields.FindField("Широта")) = ph.Latitude
+        fea.Value(fea.Fields.FindField("Долгота")) = ph.Longitude
+        fea.Value(fea.Fields.FindField("Широта2")) = ph.FormatLatitude
+        fea.Value(fea.Fields.FindField("Долгота2")) = ph.FormatLongitude
 
         fea.Value(fea.Fields.FindField("Высота")) = ph.Height
         fea.Value(fea.Fields.FindField("X")) = ph.CoordX

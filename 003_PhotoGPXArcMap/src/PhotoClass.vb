@@ -100,8 +100,8 @@ Public Class PhotoClass
     End Property
     Public Sub DefineGeometry(ByVal IsZSupport As Boolean, ByVal spGeo As ISpatialReference, ByVal spWGS As ISpatialReference)
         Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
-        p.Y = Longitude
-        p.X = Latitude
+        p.Y = Latitude
+        p.X = Longitude
 
         ' The source reference is set before Project, so Project has a reference to convert from.
         p.SpatialReference = spGeo

@@ -53,12 +53,12 @@ Public Module TestPlace
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", IO.Path.Combine(Root, "config"))
     End Sub
 
-    ''' <summary>A new folder holding the test photos (three with GPS tags, one without).</summary>
-    Public Function PhotoFolder() As String
+    ''' <summary>A new folder holding the test photos (three with GPS tags, one without), or those of another data folder.</summary>
+    Public Function PhotoFolder(Optional ByVal source As String = "photos") As String
         Prepare()
         Dim folder = IO.Path.Combine(Root, Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(folder)
-        For Each f In IO.Directory.GetFiles(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "photos"))
+        For Each f In IO.Directory.GetFiles(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, source))
             IO.File.Copy(f, IO.Path.Combine(folder, IO.Path.GetFileName(f)))
         Next
         Return folder

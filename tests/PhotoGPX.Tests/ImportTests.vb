@@ -82,6 +82,23 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub APhotoSouthAndWestOfZeroKeepsItsSigns()
+        ' rio.jpg: 22.9068 S, 43.1729 W.
+        Dim folder = TestPlace.PhotoFolder("southwest")
+        NewApp()
+        UseSetting(folder, kind:=2, multipatch:=False)
+        Dim all, gps As Integer
+        Dim fc = DirectCast(DirectCast(module_Import.ScanData(folder, "Photo", all, gps), IFeatureWorkspace).OpenFeatureClass("фото"), FeatureClass)
+        Dim rio = Row(fc, "rio.jpg")
+        Dim expected = Mercator(-43.1729, -22.9068)
+        Assert.Equal(expected(0), DirectCast(rio.Shape, IPoint).X, 0)
+        Assert.Equal(expected(1), DirectCast(rio.Shape, IPoint).Y, 0)
+        Assert.Equal(-22.9068, CDbl(rio.Value(fc.Fields.FindField("Широта"))), 4)
+        Assert.Equal("-22'54'24", rio.Value(fc.Fields.FindField("Широта2")))
+        Assert.Equal("-43'10'22", rio.Value(fc.Fields.FindField("Долгота2")))
+    End Sub
+
+    <Fact>
     Public Sub HeadingsNameTheNearestCompassPointAndSecondsCarry()
         Assert.Equal({"на северо-восток (30)", "на восток (80)", "на север (350)", "на север (360)"},
                      {30, 80, 350, 360}.Select(Function(a) New PhotoGPX.ArcGlobe.PhotoClass With {.Angle = a}.FormatAngle))
@@ -140,10 +157,12 @@ Public Class ImportTests
     Public Sub PosterStandsViewDistanceAheadAlongTheHeading()
         Dim folder = TestPlace.PhotoFolder()
         Dim photo As New PhotoGPX.ArcGlobe.PhotoClass With {.PathFileName = IO.Path.Combine(folder, "photo1.jpg"),
-                                                            .Latitude = 37.6, .Longitude = 55.9, .Height = 100, .Angle = 90}
+                                                            .Latitude = 55.9, .Longitude = 37.6, .Height = 100, .Angle = 90}
         Dim sr As New SpatialReferenceEnvironment
         photo.DefineGeometry(True, sr.CreateGeographicCoordinateSystem(4326), sr.CreateProjectedCoordinateSystem(102113))
         Dim p = DirectCast(photo.Shape, IPoint)
+        Assert.Equal(Mercator(37.6, 55.9)(0), p.X, 3)
+        Assert.Equal(Mercator(37.6, 55.9)(1), p.Y, 3)
 
         Dim poster = DirectCast(photo.DefineMulti(True, 20, 10), MultiPatch)
         ' Looking east: the photo's quad is 20 east of the point, 10 wide from north to south, and as high

@@ -6,9 +6,9 @@ Public Class PhotoClassTests
     <Fact>
     Public Sub PointIsProjectedFromDegreesAndThePosterStandsAheadAlongTheHeading()
         Dim folder = TestPlace.PhotoFolder()
-        ' Latitude holds the longitude and Longitude the latitude, as the import fills them; looking north.
+        ' Looking north.
         Dim photo As New PhotoGPX.ArcMap.PhotoClass With {.PathFileName = IO.Path.Combine(folder, "photo1.jpg"),
-                                                          .Latitude = 37.60347, .Longitude = 55.89697, .Height = 100, .Angle = 0}
+                                                          .Latitude = 55.89697, .Longitude = 37.60347, .Height = 100, .Angle = 0}
         Dim sr As New SpatialReferenceEnvironment
         photo.DefineGeometry(True, sr.CreateGeographicCoordinateSystem(4326), sr.CreateProjectedCoordinateSystem(102113))
         Dim expected = Mercator(37.60347, 55.89697)
