@@ -137,11 +137,14 @@ Public Class PhotoClass
         Dim bitm As New Bitmap(PathFileName)
         Dim bitm1 As New Bitmap(bitm, CType(bitm.Width * 0.1, Integer), CType(bitm.Height * 0.1, Integer))
         Dim bmpPath As String = Path.Combine(Path.GetDirectoryName(PathFileName), "__" & Path.GetFileNameWithoutExtension(PathFileName) & ".bmp")
-        bitm1.Save(bmpPath, ImageFormat.Bmp)
         ' The aspect ratio must be read before the bitmap is disposed; it sets the panel height.
         Dim pct As Double = bitm.Height / bitm.Width
-        bitm.Dispose()
-        bitm1.Dispose()
+        Try
+            bitm1.Save(bmpPath, ImageFormat.Bmp)
+        Finally
+            bitm.Dispose()
+            bitm1.Dispose()
+        End Try
 
         Dim pImgMat As IGeometryMaterial = New GeometryMaterial
         Dim pClrMat As IGeometryMaterial = New GeometryMaterial

@@ -472,9 +472,9 @@ Module module_Import
             Dim bmNewSmall As New Bitmap(bit, bit.Width * varAddIn.Setting.PercentChangeSize / 100,
                                          bit.Height * varAddIn.Setting.PercentChangeSize / 100)
             filename = IO.Path.Combine(IO.Path.GetDirectoryName(f), "_" & IO.Path.GetFileNameWithoutExtension(f) & ".jpg")
-            bmNewSmall.Save(filename)
-            bit = Nothing
-            bmNewSmall = Nothing
+            bmNewSmall.Save(filename, Imaging.ImageFormat.Jpeg)
+            bit.Dispose()
+            bmNewSmall.Dispose()
         Else
             filename = f
         End If
@@ -635,6 +635,7 @@ Module module_Import
                 If GetTagString("GPSLatitudeRef", etc) = "S" Then ph.Latitude = -ph.Latitude
                 If GetTagString("GPSLongitudeRef", etc) = "W" Then ph.Longitude = -ph.Longitude
             Catch ex As Exception
+                eW.Dispose()
                 Continue For
             End Try
 

@@ -121,6 +121,7 @@ Public Class windowShow
             Photos.Add(p) ' Отложим для дальнейшей обработки
             vFeat = vFCur.NextFeature
         Loop
+        If Runtime.InteropServices.Marshal.IsComObject(vFCur) Then Runtime.InteropServices.Marshal.ReleaseComObject(vFCur)
 
         ' Выведем искомые фотографии (при большом количестве, это затормозит прорисовку формы)
         cbPhoto.Items.Clear()

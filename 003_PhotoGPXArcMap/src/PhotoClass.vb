@@ -132,10 +132,13 @@ Public Class PhotoClass
         Dim bm2 As Bitmap = New Bitmap(bm, CInt(bm.Width * 0.1), CInt(bm.Height * 0.1))
         ' сохраняем и закрываем
         Dim p_file As String = IO.Path.Combine(IO.Path.GetDirectoryName(PathFileName), "__" & IO.Path.GetFileNameWithoutExtension(PathFileName) & ".bmp")
-        bm2.Save(p_file, ImageFormat.Bmp)
         Dim kp As Double = bm.Height / bm.Width
-        bm.Dispose()
-        bm2.Dispose()
+        Try
+            bm2.Save(p_file, ImageFormat.Bmp)
+        Finally
+            bm.Dispose()
+            bm2.Dispose()
+        End Try
         ' делаем текстуру
         Dim mat1, mat2 As IGeometryMaterial
         mat1 = New ESRI.ArcGIS.Analyst3D.GeometryMaterial()
