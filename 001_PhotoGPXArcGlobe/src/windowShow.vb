@@ -69,8 +69,8 @@ Public Class windowShow
 
     ' Кнопка первая
     Private Sub buFirst_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buFirst.Click
-        ' Expects at least one photo in the list.
-        cbPhoto.SelectedIndex = 0
+        ' A layer without photos leaves the list empty and nothing to select.
+        If cbPhoto.Items.Count > 0 Then cbPhoto.SelectedIndex = 0
     End Sub
     ' Кнопка предыдущая
     Private Sub buPrev_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buPrev.Click
@@ -196,7 +196,8 @@ Public Class windowShow
         ' Если на карте нет фрейма, у подложки также не задана система координат
         If Not sExt.SpatialReference Is Nothing Then
             ' Экран знает, если он в градусах, спроецируем проинтервалы в 500 м (на 2 мм примерно)
-            If TypeOf (sExt.SpatialReference) Is IGeographicCoordinateSystem Then sExt.Project(p.Shape.SpatialReference)
+            ' The view's size is taken in the point's units, whichever system the map has.
+            If sExt.SpatialReference.Name <> p.Shape.SpatialReference.Name Then sExt.Project(p.Shape.SpatialReference)
             sWidth = sExt.Width
             sHeight = sExt.Height
         Else
@@ -214,7 +215,7 @@ Public Class windowShow
         pExt.YMax += sHeight / 2
 
         ' Отображаем выделенную область
-        varAddIn.ZoomMap(pExt)
+        varAddIn.ZoomMap(varAddIn.GetExtent(pExt))
 
         ' Поворачиваем карту согласно азимуту при съемки
         vMap.ScreenDisplay.DisplayTransformation.Rotation = p.Angle
