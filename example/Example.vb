@@ -1,16 +1,16 @@
-' Example for the two libraries: starts 002's add-in entry point as a host would, then uses 003's
-' PhotoClass on a photo (the first argument) and its SettingClass.
+' Example for the two libraries: starts My's add-in entry point as a host would, then uses
+' PhotoGPX.ArcMap's PhotoClass on a photo (the first argument) and its SettingClass.
 Imports ESRI.ArcGIS.ArcGlobe
 Imports ESRI.ArcGIS.Geometry
 Imports PhotoGPX.ArcMap
 
 Module Example
     Sub Main(ByVal args As String())
-        ' 002: the first entry point started becomes the manager that holds the hook.
+        ' My: the first entry point started becomes the manager that holds the hook.
         Dim entry As New Global.My.Internal.AddInStartupObject
         Console.WriteLine("Entry point is the manager: " & entry.HostInitialize(New GMxApplication) & ", " & (Global.My.Internal.AddInStartupObject.GetThis() Is entry))
 
-        ' 003: a photo taken at 55.89697 N, 37.60347 E, looking east.
+        ' PhotoGPX.ArcMap: a photo taken at 55.89697 N, 37.60347 E, looking east.
         Dim photo As New PhotoClass With {.PathFileName = If(args.Length > 0, args(0), "photo.jpg"), .DateCreate = #8/25/2014 10:00:00 AM#,
                                           .Latitude = 55.89697, .Longitude = 37.60347, .Height = 150.5, .Angle = 90}
         Dim sr As New SpatialReferenceEnvironment

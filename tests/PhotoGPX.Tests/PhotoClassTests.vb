@@ -1,7 +1,7 @@
 Imports ESRI.ArcGIS.Geometry
 Imports Xunit
 
-''' <summary>003's PhotoClass, the library's own (001 keeps a class of its own, tested in ImportTests).</summary>
+''' <summary>PhotoGPX.ArcMap's PhotoClass, the library's own (PhotoGPX.ArcGlobe keeps a class of its own, tested in ImportTests).</summary>
 Public Class PhotoClassTests
     <Fact>
     Public Sub PointIsProjectedFromDegreesAndThePosterStandsAheadAlongTheHeading()
