@@ -71,7 +71,7 @@ Public Class ClassINI
         ' Values longer than 1499 characters come back cut short, because the 1500-character
         ' buffer also holds the terminating null. The returned count is not used.
         Dim sb As New StringBuilder(1500)
-        Dim i As Integer = GetPrivateProfileString(Section, Key, DefaultValue, sb, sb.Capacity, IniFile)
+        GetPrivateProfileString(Section, Key, DefaultValue, sb, sb.Capacity, IniFile)
         Return sb.ToString()
 
     End Function

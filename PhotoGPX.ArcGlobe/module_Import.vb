@@ -267,8 +267,7 @@ Module module_Import
 
         Dim fldShp As IFieldEdit = New Field
 
-        Dim fedit As IFieldEdit = fldShp
-        With fedit
+        With fldShp
             .Name_2 = "SHAPE"
             .Type_2 = esriFieldType.esriFieldTypeGeometry
             .GeometryDef_2 = tDef
@@ -373,14 +372,13 @@ Module module_Import
         myGP.Execute(EA, Nothing)
 
         Dim pMap As IBasicMap = varAddIn.GetMap()
-        Dim pMapLayers As IBasicMap = pMap
 
         Dim pEnuml As IEnumLayer
         Dim pUID As New ESRI.ArcGIS.esriSystem.UID
         pUID.Value = "{40A9E885-5533-11d0-98BE-00805F7CED21}"
         ' False means group layers are not searched, so a matching layer inside a group stays in
         ' the map.
-        pEnuml = pMapLayers.Layers(pUID, False)
+        pEnuml = pMap.Layers(pUID, False)
 
         Dim pFeatureLayer As IFeatureLayer = pEnuml.Next()
         Dim ds2 As IDataset

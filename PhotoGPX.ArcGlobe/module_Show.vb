@@ -52,18 +52,16 @@ Module module_Show
         If map Is Nothing Then Exit Function
 
         'Проверка всех слоев на фотографий
-        Dim mapLay As IBasicMap
         Dim classID As UID
         Dim enumLay As IEnumLayer
         Dim Lay As IFeatureLayer
 
         'Собираем список слоев из Карты
-        mapLay = map
         classID = New UIDClass
         ' Only layers exposing this interface ID are enumerated. False keeps the search out of
         ' group layers.
         classID.Value = "{40A9E885-5533-11d0-98BE-00805F7CED21}"
-        enumLay = mapLay.Layers(classID, False)
+        enumLay = map.Layers(classID, False)
 
         'Проверяем все найденные слои
         Lay = enumLay.Next

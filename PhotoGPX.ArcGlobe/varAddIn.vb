@@ -73,7 +73,7 @@ Public Module varAddIn
     ''' Приводит  Расширение к системе координат Врезки 
     ''' </summary>
     Public Function GetExtent(ext As ESRI.ArcGIS.Geometry.IEnvelope) As ESRI.ArcGIS.Geometry.IEnvelope
-        Dim map As IActiveView = GetMap()
+        Dim map As IBasicMap = GetMap()
         ' Without a map, the envelope is returned as is, without a copy.
         If map Is Nothing Then Return ext
 
@@ -82,7 +82,7 @@ Public Module varAddIn
 
         Dim rez As IEnvelope
 
-        spMap = CType(map, IBasicMap).SpatialReference
+        spMap = map.SpatialReference
         spExt = ext.SpatialReference
 
 

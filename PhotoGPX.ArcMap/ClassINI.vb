@@ -16,8 +16,7 @@ Public Class ClassINI
         Try
             WritePrivateProfileString(section, key, value, IniFile)
         Catch ex As Exception
-            Dim sAns As String = ""
-            WritePrivateProfileString(section, key, sAns, IniFile)
+            WritePrivateProfileString(section, key, "", IniFile)
         End Try
     End Sub
     ''' <summary>
@@ -25,18 +24,14 @@ Public Class ClassINI
     ''' True.
     ''' </summary>
     Public Sub WriteBooleanKeyValue(ByVal section As String, ByVal key As String, ByVal value As Boolean)
-        Dim sAns As String
         Try
             If value Then
-                sAns = "да"
-                WritePrivateProfileString(section, key, sAns, IniFile)
+                WritePrivateProfileString(section, key, "да", IniFile)
             Else
-                sAns = "нет"
-                WritePrivateProfileString(section, key, sAns, IniFile)
+                WritePrivateProfileString(section, key, "нет", IniFile)
             End If
         Catch ex As Exception
-            sAns = "нет"
-            WritePrivateProfileString(section, key, sAns, IniFile)
+            WritePrivateProfileString(section, key, "нет", IniFile)
         End Try
     End Sub
     ''' <summary>
@@ -44,36 +39,29 @@ Public Class ClassINI
     ''' so a file written under another decimal separator may read back as the default.
     ''' </summary>
     Public Sub WriteNumberKeyValue(ByVal section As String, ByVal key As String, ByVal value As Double)
-        Dim sAns As String
         Try
-            sAns = value.ToString
-            WritePrivateProfileString(section, key, sAns, IniFile)
+            WritePrivateProfileString(section, key, value.ToString, IniFile)
         Catch ex As Exception
-            sAns = ""
-            WritePrivateProfileString(section, key, sAns, IniFile)
+            WritePrivateProfileString(section, key, "", IniFile)
         End Try
     End Sub
     Public Sub WriteDateKeyValue(ByVal section As String, ByVal key As String, ByVal value As Date)
-        Dim sAns As String
         Try
-            sAns = value.ToString()
-            WritePrivateProfileString(section, key, sAns, IniFile)
+            WritePrivateProfileString(section, key, value.ToString(), IniFile)
         Catch ex As Exception
-            sAns = ""
-            WritePrivateProfileString(section, key, sAns, IniFile)
+            WritePrivateProfileString(section, key, "", IniFile)
         End Try
     End Sub
     Private Function GetValue(ByVal Section As String, ByVal Key As String, ByVal DefaultValue As String) As String
         ' Values longer than 1499 characters come back cut short, because the 1500-character
         ' buffer includes the terminator.
         Dim retList As New StringBuilder(1500)
-        Dim length As Integer = GetPrivateProfileString(Section, Key, DefaultValue, retList, retList.Capacity, IniFile)
+        GetPrivateProfileString(Section, Key, DefaultValue, retList, retList.Capacity, IniFile)
         Return retList.ToString
     End Function
     Public Function ReadStringKeyValue(ByVal section As String, ByVal key As String, ByVal def As String) As String
         Try
-            Dim sAns As String = GetValue(section, key, def)
-            Return sAns
+            Return GetValue(section, key, def)
         Catch ex As Exception
             Return def
         End Try
@@ -94,19 +82,15 @@ Public Class ClassINI
 
     End Function
     Public Function ReadNumberKeyValue(ByVal section As String, ByVal key As String, ByVal def As Double) As Double
-        Dim sAns As String = ""
         Try
-            sAns = GetValue(section, key, CStr(def))
-            Return Convert.ToDouble(sAns)
+            Return Convert.ToDouble(GetValue(section, key, CStr(def)))
         Catch ex As Exception
             Return def
         End Try
     End Function
     Public Function ReadDateKeyValue(ByVal section As String, ByVal key As String, ByVal def As Date) As Date
-        Dim sAns As String = ""
         Try
-            sAns = GetValue(section, key, CStr(def))
-            Return Convert.ToDateTime(sAns)
+            Return Convert.ToDateTime(GetValue(section, key, CStr(def)))
         Catch ex As Exception
             Return def
         End Try

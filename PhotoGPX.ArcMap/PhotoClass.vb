@@ -298,7 +298,7 @@ Public Class PhotoClass
         genMultiPatchCreator.SetTextureWKSPoint(7, wksP2)
 
         Dim multiPatch As IMultiPatch
-        multiPatch = CType(genMultiPatchCreator.CreateMultiPatch(), IMultiPatch)
+        multiPatch = genMultiPatchCreator.CreateMultiPatch()
         genMultiPatchCreator.ClearResources()
 
         DefineMulti = multiPatch
