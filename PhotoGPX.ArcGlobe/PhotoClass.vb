@@ -66,14 +66,14 @@ Public Class PhotoClass
 
     Public ReadOnly Property FormatAngle As String
         Get
-            Dim corp() As String = {"на север", "на северо-восток", "на восток", "на юго-восток", "на юг", "на юго-запад", "на запад", "на северо-запад"}
+            Dim compass() As String = {"на север", "на северо-восток", "на восток", "на юго-восток", "на юг", "на юго-запад", "на запад", "на северо-запад"}
             ' Each compass sector spans 45 degrees centred on its direction, and CInt rounds halves
             ' to even. Angle 80 gives 80 / 45 = 1.8, rounded to 2, "на восток". Angle 350 gives 7.8,
             ' rounded to 8, which is north again.
             Dim i = CInt(Me.Angle / 45)
             If i < 0 Then i = 0
             If i = 8 Then i = 0
-            Return corp(i) & " (" & Format(Me.Angle, "N0") & ")"
+            Return compass(i) & " (" & Format(Me.Angle, "N0") & ")"
         End Get
     End Property
 
@@ -109,15 +109,15 @@ Public Class PhotoClass
     ''' <summary>
     ''' Задать геометрию точки
     ''' </summary>
-    Public Sub DefineGeometry(ByVal IsZSupport As Boolean, ByVal spGeo As ISpatialReference, ByVal spWGS As ISpatialReference)
+    Public Sub DefineGeometry(ByVal IsZSupport As Boolean, ByVal gcs As ISpatialReference, ByVal pcs As ISpatialReference)
         Dim pPoint As IPoint
         pPoint = New Point
         pPoint.Y = Latitude
         pPoint.X = Longitude
-        pPoint.SpatialReference = spGeo
-        ' Project converts the coordinates in place from spGeo into spWGS. Z is set only after
+        pPoint.SpatialReference = gcs
+        ' Project converts the coordinates in place from gcs into pcs. Z is set only after
         ' projection.
-        pPoint.Project(spWGS)
+        pPoint.Project(pcs)
         If IsZSupport Then
             CType(pPoint, IZAware).ZAware = True
             pPoint.Z = Height

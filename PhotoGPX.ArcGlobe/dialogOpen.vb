@@ -14,7 +14,7 @@ Public Class dialogOpen
     ''' Sets the controls from the last choices for this viewer. Posters can be chosen only when the
     ''' geodatabase has them; the counts are shown when the import gives them.
     ''' </summary>
-    Public Sub Prepare(ByVal fcPoint As ESRI.ArcGIS.Geodatabase.IFeatureClass, ByVal fcMulti As ESRI.ArcGIS.Geodatabase.IFeatureClass, ByVal cntAll As Integer, ByVal cntGPX As Integer, ByVal after As SOpen)
+    Public Sub Prepare(ByVal fcPoint As ESRI.ArcGIS.Geodatabase.IFeatureClass, ByVal fcMulti As ESRI.ArcGIS.Geodatabase.IFeatureClass, ByVal cntAll As Integer, ByVal cntGPS As Integer, ByVal after As SOpen)
         ckPoint.Checked = after.IsPoint
         ' A style out of the list leaves nothing selected, which ShowLayers draws as circles.
         If after.StylePoint >= 0 And after.StylePoint < cbPoint.Items.Count Then cbPoint.SelectedIndex = after.StylePoint Else cbPoint.SelectedIndex = -1
@@ -26,7 +26,7 @@ Public Class dialogOpen
         rbMapNothing.Checked = (after.MapAction <> 0 And after.MapAction <> 1)
 
         If cntAll > 0 Then
-            laCount.Text = String.Format("Всего фотографий: {0}. Фотографий с координатами: {1}", cntAll.ToString, cntGPX.ToString)
+            laCount.Text = String.Format("Всего фотографий: {0}. Фотографий с координатами: {1}", cntAll.ToString, cntGPS.ToString)
         Else
             laCount.Text = String.Format("Фотографий: {0}", fcPoint.FeatureCount(Nothing).ToString)
         End If

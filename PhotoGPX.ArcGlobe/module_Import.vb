@@ -160,7 +160,7 @@ Module module_Import
         Return fOID
     End Function
 
-    Public Function AddFieldOID2() As IField
+    Public Function AddFieldAttachmentID() As IField
         Dim fOID As IFieldEdit = New Field
         With fOID
             .Name_2 = "ATTACHMENTID"
@@ -401,24 +401,24 @@ Module module_Import
     Public Function GetCoordinate(ByVal s As String) As Double
         ' s = 55°53'49.09"
         Dim f As String
-        Dim dd0, dd1, dd2 As Double
+        Dim degrees, minutes, seconds As Double
 
         Dim arrString() As String = s.Split("°")
-        dd0 = Convert.ToDouble(arrString(0))
+        degrees = Convert.ToDouble(arrString(0))
         Dim arrString1() As String = arrString(1).Split("'")
-        dd1 = Convert.ToDouble(Trim(arrString1(0)))
+        minutes = Convert.ToDouble(Trim(arrString1(0)))
         f = arrString1(1)
         f = Left(f, Len(f) - 1)
-        dd2 = Convert.ToDouble(Trim(f))
+        seconds = Convert.ToDouble(Trim(f))
 
-        Return dd0 + dd1 / 60 + dd2 / 3600
+        Return degrees + minutes / 60 + seconds / 3600
     End Function
 
     ''' <summary>
     ''' Returns the number before the first space. An empty or non-numeric value throws, and the
     ''' caller then uses 0.
     ''' </summary>
-    Public Function GetH(ByVal s As String) As Double
+    Public Function GetHeight(ByVal s As String) As Double
         Dim arr() As String = s.Split(" ")
         Return Convert.ToDouble(arr(0))
     End Function
@@ -640,7 +640,7 @@ Module module_Import
             ' Дополнительные свойства изображения
             Try
                 ' A missing altitude and a real altitude of 0 are stored the same way.
-                ph.Height = GetH(GetTagString("GPSAltitude", etc))
+                ph.Height = GetHeight(GetTagString("GPSAltitude", etc))
             Catch ex As Exception
                 ph.Height = 0
             End Try

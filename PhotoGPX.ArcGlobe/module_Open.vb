@@ -110,7 +110,7 @@ Module module_Open
     ''' <summary>
     ''' Добавляем слои на карту: активную врезку с точками и мультиточками
     ''' </summary>
-    Public Sub MasterAddLayer(space As IFeatureWorkspace, cntAll As Integer, cntGPX As Integer)
+    Public Sub MasterAddLayer(space As IFeatureWorkspace, cntAll As Integer, cntGPS As Integer)
         ' A Nothing workspace is ignored silently. Messages are shown only for the checks
         ' below.
         If space Is Nothing Then Exit Sub
@@ -150,7 +150,7 @@ Module module_Open
         If TypeOf My.ArcGlobe.ThisApplication Is IMxApplication Then after = varAddIn.Setting.OpenMap
         If TypeOf My.ArcGlobe.ThisApplication Is ISxApplication Then after = varAddIn.Setting.OpenScene
         If TypeOf My.ArcGlobe.ThisApplication Is IGMxApplication Then after = varAddIn.Setting.OpenGlobe
-        varAddIn.diaOpen.Prepare(fcPoint, fcMulti, cntAll, cntGPX, after)
+        varAddIn.diaOpen.Prepare(fcPoint, fcMulti, cntAll, cntGPS, after)
 
         'Проверка открытия
         If Not (varAddIn.diaOpen.ShowDialog = Windows.Forms.DialogResult.OK) Then

@@ -98,14 +98,14 @@ Public Class PhotoClass
             End If
         End Get
     End Property
-    Public Sub DefineGeometry(ByVal IsZSupport As Boolean, ByVal spGeo As ISpatialReference, ByVal spWGS As ISpatialReference)
+    Public Sub DefineGeometry(ByVal IsZSupport As Boolean, ByVal gcs As ISpatialReference, ByVal pcs As ISpatialReference)
         Dim p As IPoint = New ESRI.ArcGIS.Geometry.Point
         p.Y = Latitude
         p.X = Longitude
 
         ' The source reference is set before Project, so Project has a reference to convert from.
-        p.SpatialReference = spGeo
-        p.Project(spWGS)
+        p.SpatialReference = gcs
+        p.Project(pcs)
         ' Height is set only after projection and only when Z is supported; otherwise the point
         ' stays 2D.
         If IsZSupport Then
@@ -175,24 +175,24 @@ Public Class PhotoClass
 
         ' Сдвигаем фото на расстояние ViewDistance
         Dim rad As Double = (90 - Angle) * Math.PI / 180
-        Dim x1, x2, x3, x4, x5, y1, y2, y3, y4, y6, z0 As Double
-        x5 = p.X + Math.Cos(rad) * ViewDistance
-        y6 = p.Y + Math.Sin(rad) * ViewDistance
+        Dim x1, x2, x3, x4, xCentre, y1, y2, y3, y4, yCentre, z0 As Double
+        xCentre = p.X + Math.Cos(rad) * ViewDistance
+        yCentre = p.Y + Math.Sin(rad) * ViewDistance
 
         'вертикальный квадрат видимости
-        x1 = x5 + Math.Cos(rad + Math.PI / 2) * ViewWidth / 2
-        y1 = y6 + Math.Sin(rad + Math.PI / 2) * ViewWidth / 2
-        x2 = x5 + Math.Cos(rad - Math.PI / 2) * ViewWidth / 2
-        y2 = y6 + Math.Sin(rad - Math.PI / 2) * ViewWidth / 2
+        x1 = xCentre + Math.Cos(rad + Math.PI / 2) * ViewWidth / 2
+        y1 = yCentre + Math.Sin(rad + Math.PI / 2) * ViewWidth / 2
+        x2 = xCentre + Math.Cos(rad - Math.PI / 2) * ViewWidth / 2
+        y2 = yCentre + Math.Sin(rad - Math.PI / 2) * ViewWidth / 2
 
         ' The grey second panel sits 0.01 farther out, behind the photo panel.
-        x5 = p.X + Math.Cos(rad) * (ViewDistance + 0.01)
-        y6 = p.Y + Math.Sin(rad) * (ViewDistance + 0.01)
+        xCentre = p.X + Math.Cos(rad) * (ViewDistance + 0.01)
+        yCentre = p.Y + Math.Sin(rad) * (ViewDistance + 0.01)
 
-        x3 = x5 + Math.Cos(rad + Math.PI / 2) * ViewWidth / 2
-        y3 = y6 + Math.Sin(rad + Math.PI / 2) * ViewWidth / 2
-        x4 = x5 + Math.Cos(rad - Math.PI / 2) * ViewWidth / 2
-        y4 = y6 + Math.Sin(rad - Math.PI / 2) * ViewWidth / 2
+        x3 = xCentre + Math.Cos(rad + Math.PI / 2) * ViewWidth / 2
+        y3 = yCentre + Math.Sin(rad + Math.PI / 2) * ViewWidth / 2
+        x4 = xCentre + Math.Cos(rad - Math.PI / 2) * ViewWidth / 2
+        y4 = yCentre + Math.Sin(rad - Math.PI / 2) * ViewWidth / 2
 
         If isZsupport Then
             z0 = p.Z
@@ -312,19 +312,19 @@ Public Class PhotoClass
     ''' sign in front, so −37.5 gives −37'30'0.
     ''' </summary>
     Private Function ToFormat(ByVal zz As Double) As String
-        Dim Ugol1, Ugol2, Ugol3 As Integer
+        Dim degrees, minutes, seconds As Integer
         Dim buf As Double
         Dim az As Double = Math.Abs(zz)
-        Ugol1 = Int(az)
-        buf = az - Ugol1
-        Ugol2 = Int(buf * 60)
-        buf = (az - Ugol1) * 60
+        degrees = Int(az)
+        buf = az - degrees
+        minutes = Int(buf * 60)
+        buf = (az - degrees) * 60
         buf = buf - Int(buf)
-        Ugol3 = buf * 60
-        If Ugol3 = 60 Then Ugol3 = 0 : Ugol2 += 1
-        If Ugol2 = 60 Then Ugol2 = 0 : Ugol1 += 1
+        seconds = buf * 60
+        If seconds = 60 Then seconds = 0 : minutes += 1
+        If minutes = 60 Then minutes = 0 : degrees += 1
 
-        ToFormat = If(zz < 0, "-", "") & Ugol1.ToString & "'" & Ugol2.ToString & "'" & Ugol3.ToString
+        ToFormat = If(zz < 0, "-", "") & degrees.ToString & "'" & minutes.ToString & "'" & seconds.ToString
     End Function
 
 End Class

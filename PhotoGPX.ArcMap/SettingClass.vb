@@ -177,16 +177,16 @@ Public Class SettingClass
             .MapAction = CInt(iniSetting.ReadNumberKeyValue("Open", "MapActionScene", 0))
             Me.OpenScene = sceneOpen
         End With
-        'OpenGloble
-        Dim openGloble As SOpen
-        With openGloble
+        'Open globe
+        Dim globeOpen As SOpen
+        With globeOpen
             .IsPoint = iniSetting.ReadBooleanKeyValue("Open", "OpenPointGlobe", False)
             .IsMulti = iniSetting.ReadBooleanKeyValue("Open", "OpenMultiGlobe", True)
             ' The globe alone defaults StylePoint to 2. StylePoint and MapAction are not
             ' range-checked anywhere here.
             .StylePoint = CInt(iniSetting.ReadNumberKeyValue("Open", "StylePointGlobe", 2))
             .MapAction = CInt(iniSetting.ReadNumberKeyValue("Open", "MapActionGlobe", 0))
-            Me.OpenGlobe = openGloble
+            Me.OpenGlobe = globeOpen
         End With
         'kich thuoc form
         Me.ShowLeft = CInt(iniSetting.ReadNumberKeyValue("Show", "ShowLeft", 10))

@@ -108,9 +108,9 @@ Public Class ImportTests
     <Fact>
     Public Sub TagFormsParseAndEmptyTagsThrow()
         Assert.Equal(55 + 53 / 60 + 49.09 / 3600, module_Import.GetCoordinate("55°53'" & (49.09).ToString() & """"), 9)
-        Assert.Equal(150.5, module_Import.GetH((150.5).ToString() & " m"))
+        Assert.Equal(150.5, module_Import.GetHeight((150.5).ToString() & " m"))
         Assert.ThrowsAny(Of Exception)(Function() module_Import.GetCoordinate(""))
-        Assert.ThrowsAny(Of Exception)(Function() module_Import.GetH(""))
+        Assert.ThrowsAny(Of Exception)(Function() module_Import.GetHeight(""))
     End Sub
 
     <Fact>
