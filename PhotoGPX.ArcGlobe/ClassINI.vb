@@ -8,7 +8,7 @@ Public Class ClassINI
     ''' Writes go through the ANSI entry point while reads use Auto; values written here are read
     ''' back by the same file name.
     ''' </summary>
-    Private Declare Ansi Function WritePrivateProfileString& Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName$, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName$)
+    Private Declare Ansi Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Long
     Private Declare Auto Function GetPrivateProfileString Lib "kernel32" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As StringBuilder, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
 
     Public Sub New(ByVal filename As String)

@@ -24,7 +24,7 @@ Public Module varAddIn
     'Форма просмотра фотографий 
     Public winShow As windowShow
 
-    'Текущее Арс г.ис приложение 
+    'Текущее АрсГИС приложение 
     Public App As IApplication
 
     ''' <summary>

@@ -1,14 +1,14 @@
 Public Class SettingClass
     ''' <summary>
-    ''' Thư mục chứa ảnh xuất ra
+    ''' The folder whose photos are imported
     ''' </summary>
     Public Property DirectoryPhoto() As String
     ''' <summary>
-    ''' Xuất dữ liệu dạng Arcgis geodatabase
+    ''' True: Photo.gdb is created in the photo folder; False: the user names the geodatabase
     ''' </summary>
     Public Property IsDirectoryGDB() As Boolean
     ''' <summary>
-    ''' Loại ảnh hiện thị đành cho GPS / 0: or jpg; 1: hoặc GIF; 2:hoặc PNG; 
+    ''' How the photo is stored: 0 as an attachment, 1 in a raster field, 2 not at all
     ''' </summary>
     Private iKindSaveImage As Int32
     ''' <summary>
