@@ -177,6 +177,7 @@ Partial Class windowShow
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.SizableToolWindow
         Me.Name = "windowShow"
         Me.ShowInTaskbar = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Text = "Просмотр фотографий"
         Me.TopMost = True
         CType(Me.pbPhoto, System.ComponentModel.ISupportInitialize).EndInit()

@@ -139,6 +139,7 @@ Public Class ShowTests
         AddLayer(app, ws, "фото", "Фотографии")
         module_Show.MasterShow(app)
         Dim w = varAddIn.winShow
+        Assert.Equal({varAddIn.Setting.ShowLeft, varAddIn.Setting.ShowTop}, {w.Left, w.Top})
 
         Assert.Equal({"Фотографии"}, w.cbLayer.Items.Cast(Of String)())
         Dim steps As New List(Of String) From {w.laCount.Text}
